@@ -8,10 +8,9 @@ Namespace SolidWorks.Interop.sldworks
         Public ReadOnly Property ActiveDoc As Object
 
         ' Opens a model file as the active document.
-        Public Function OpenDoc(ByVal path As String) As ModelDoc2
+        Public Sub OpenDoc(ByVal path As String)
             _ActiveDoc = New ModelDoc2(IO.File.ReadAllLines(path))
-            Return _ActiveDoc
-        End Function
+        End Sub
     End Class
 
     Public Class ModelDoc2
