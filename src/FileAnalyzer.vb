@@ -61,9 +61,8 @@ Partial Public Class FileAnalyzer
                     For Each vConfig As String In vConfigs
                         swConfig = mDoc.GetConfigurationByName(vConfig)
 
-                        ' The returned state is read as a Boolean, and a configuration is listed
-                        ' only when it comes back False.
-                        bIsSupp = swConfig.GetComponentSuppressionState(vFeature.Name)
+                        ' A configuration is listed only when the returned state is not suppressed.
+                        bIsSupp = (swConfig.GetComponentSuppressionState(vFeature.Name) = SolidWorks.Interop.swconst.swComponentSuppressionState_e.swComponentSuppressed)
                         If Not bIsSupp Then
                             treeNodeNew.Nodes.Add(vConfig)
                         End If

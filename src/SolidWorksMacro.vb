@@ -153,18 +153,21 @@ Public NotInheritable Class SolidWorksMacro
     Private Function GetParentProcess(ByVal childProc As Process) As Process
         ' The query filters on one process id, so at most one row is expected.
         Dim query As New WqlObjectQuery("Select * from Win32_Process where ProcessID=" + childProc.Id.ToString())
-        Dim search As New ManagementObjectSearcher(query)
-        If search Is Nothing Then
-            Return Nothing
-        End If
-        For Each info As ManagementObject In search.Get()
-            Dim id As Integer = 0
-            ' The first row with a parseable ParentProcessId decides the result. GetProcessById
-            ' throws when that process is no longer running.
-            If Integer.TryParse(info.GetPropertyValue("ParentProcessId").ToString(), id) Then
-                Return Process.GetProcessById(id)
+        Using search As New ManagementObjectSearcher(query)
+            If search Is Nothing Then
+                Return Nothing
             End If
-        Next
+            Using results As ManagementObjectCollection = search.Get()
+                For Each info As ManagementObject In results
+                    Dim id As Integer = 0
+                    ' The first row with a parseable ParentProcessId decides the result. GetProcessById
+                    ' throws when that process is no longer running.
+                    If Integer.TryParse(info.GetPropertyValue("ParentProcessId").ToString(), id) Then
+                        Return Process.GetProcessById(id)
+                    End If
+                Next
+            End Using
+        End Using
         ' Nothing is returned when the query yields no usable row, and that ends the caller's
         ' walk.
         Return Nothing

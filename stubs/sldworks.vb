@@ -114,9 +114,10 @@ Namespace SolidWorks.Interop.sldworks
             Me.Name = name
         End Sub
 
-        ' True where the named feature is suppressed in this configuration.
-        Public Function GetComponentSuppressionState(ByVal name As String) As Boolean
-            Return doc.FeatureByName(name).SuppressedIn.Contains(Me.Name)
+        ' The named feature's state in this configuration: suppressed or fully resolved.
+        Public Function GetComponentSuppressionState(ByVal name As String) As Integer
+            Return If(doc.FeatureByName(name).SuppressedIn.Contains(Me.Name),
+                swComponentSuppressionState_e.swComponentSuppressed, swComponentSuppressionState_e.swComponentFullyResolved)
         End Function
     End Class
 End Namespace

@@ -7,6 +7,11 @@ Namespace SolidWorks.Interop.swconst
         swDocDRAWING = 3
     End Enum
 
+    Public Enum swComponentSuppressionState_e
+        swComponentSuppressed = 0
+        swComponentFullyResolved = 2
+    End Enum
+
     Public Enum swInConfigurationOpts_e
         swAllConfiguration = 1
     End Enum
