@@ -83,11 +83,10 @@ Partial Public Class FileAnalyzer
 
 
     Private Sub tvFeatures_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvFeatures.MouseDoubleClick
-        Dim senderTree As TreeView = CType(sender, TreeView)
         Dim mDoc As SolidWorks.Interop.sldworks.ModelDoc2
         Dim mFeatMgr As FeatureManager
 
-        mDoc = CType(swApp.ActiveDoc, ModelDoc2)
+        mDoc = swApp.ActiveDoc
         ' To turn off bullseye of all features, select none
         mDoc.ClearSelection2(True)
 
