@@ -23,8 +23,7 @@ Namespace My.Resources
         Public Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If _resMgr Is Nothing Then
-                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("My.Resources.MyResources", GetType(MyResources).Assembly)
-                    _resMgr = temp
+                    _resMgr = New Global.System.Resources.ResourceManager("My.Resources.MyResources", GetType(MyResources).Assembly)
                 End If
                 Return _resMgr
             End Get
